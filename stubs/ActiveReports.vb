@@ -154,19 +154,17 @@ Namespace DataDynamics.ActiveReports
             subPrint(Of ReportHeader)()
             subPrint(Of PageHeader)()
             Dim objGroup As GroupHeader = Sections.Values.OfType(Of GroupHeader)().FirstOrDefault()
-            Dim blnGroup As Boolean = False
             Dim objValue As Object = Nothing
             Do Until eArgs.EOF
-                If objGroup IsNot Nothing AndAlso (Not blnGroup OrElse Not Equals(Fields(objGroup.DataField).Value, objValue)) Then
-                    If blnGroup Then subPrint(Of GroupFooter)()
+                If objGroup IsNot Nothing AndAlso Not Equals(Fields(objGroup.DataField).Value, objValue) Then
+                    If objValue IsNot Nothing Then subPrint(Of GroupFooter)()
                     objValue = Fields(objGroup.DataField).Value
-                    blnGroup = True
                     objGroup.subPrint()
                 End If
                 subPrint(Of Detail)()
                 RaiseEvent FetchData(Me, eArgs)
             Loop
-            If blnGroup Then subPrint(Of GroupFooter)()
+            If objValue IsNot Nothing Then subPrint(Of GroupFooter)()
             subPrint(Of ReportFooter)()
             subPrint(Of PageFooter)()
         End Sub

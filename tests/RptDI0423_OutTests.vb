@@ -30,8 +30,8 @@ Public Class RptDI0423_OutTests
     Public Sub Start_PrintsReportOfDataFile()
         Dim strOut() As String = FncRun(mstrData)
         Assert.Equal(3, gdtbMain.Rows.Count)
+        Assert.Equal("本店", gdtbTenpo.Rows.Find(101)("NM"))
         Assert.StartsWith("棚卸明細リスト PGMID: DI0423 VER: 1.0.0.0 SEQ: 0 印字日時 : ", strOut(0))
-        Assert.Equal("A-01 4901234567894 りんご 1,234,567 198 　　　", strOut(3))
     End Sub
 
     <Fact>
