@@ -274,11 +274,13 @@ Public Class RptDI0423_Out
 
         Me.Fields("TANA").Value = drr("TANA")
 
-        ' Only 1 and 3 are mapped. Any other value leaves KUBN as the previous row set it.
+        ' Only 3 prints a label. 1 and any other value print blank.
         If CInt(drr("KUBN")) = 1 Then
             Me.Fields("KUBN").Value = ""
         ElseIf CInt(drr("KUBN")) = 3 Then
             Me.Fields("KUBN").Value = "部門振替"
+        Else
+            Me.Fields("KUBN").Value = ""
         End If
 
         ' CLng drops leading zeros and the format adds no grouping, so "0123" prints as "123".

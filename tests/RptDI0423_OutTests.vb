@@ -55,6 +55,7 @@ Public Class RptDI0423_OutTests
         Assert.Equal("A-01 4901234567894 りんご 1,234,567 198 　　　", strOut(3))
         Assert.Equal("A-02 部門振替 49012345 みかん缶 5 1,250 エラー", strOut(5))
         Assert.Equal("B-01 4909876543210 食パン 0 150 　　　", strOut(8))
+        Assert.Equal("A-03 49012345 みかん缶 5 1,250 エラー", FncRun("TENPO|101|本店", mstrData(2), mstrData(2).Replace("A-02|3", "A-03|2"))(5))
     End Sub
 
     <Fact>
