@@ -16,6 +16,7 @@ Public Class RptDI0423_OutTests
             modDI0423.Main({strPath})
         Finally
             Console.SetOut(objOut)
+            IO.File.Delete(strPath)
         End Try
         Return objWriter.ToString().TrimEnd(ControlChars.Lf).Split(ControlChars.Lf)
     End Function
