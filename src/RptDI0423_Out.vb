@@ -154,7 +154,7 @@ Public Class RptDI0423_Out
     ''' <summary>
     ''' レポートの初期化
     ''' </summary>
-    Private Sub RptMt0403_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
+    Private Sub RptDI0423_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
 
         '背景色を白に変更
         Me.Detail.BackColor = Color.Empty
@@ -230,7 +230,7 @@ Public Class RptDI0423_Out
     ''' <summary>
     ''' 明細データフェッチ
     ''' </summary>
-    Private Sub RptMt0403_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
+    Private Sub RptDI0423_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
 
         ' One element, because the lookup passes a single key value.
         Dim objKEY(0) As Object             ' 検索キー
